@@ -1,0 +1,14 @@
+Option Strict On
+Option Explicit On
+
+Partial Public Class AdminMaster
+    
+    '''<summary>
+    '''mnuUsers control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents mnuUsers As Global.System.Web.UI.HtmlControls.HtmlGenericControl
+End Class
