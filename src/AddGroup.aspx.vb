@@ -7,7 +7,7 @@ Public Class AddGroup
 
     Public ReadOnly Property GroupKey As String
         Get
-            Return IIf(String.IsNullOrEmpty(Request("groupkey")), String.Empty, Request("groupkey").Replace(" ", "+").Replace("\/", "/"))
+            Return If(String.IsNullOrEmpty(Request("groupkey")), String.Empty, Request("groupkey").Replace(" ", "+").Replace("\/", "/"))
         End Get
     End Property
 

@@ -23,6 +23,7 @@ Public Class UsersTests
     <Theory>
     <InlineData("Users.aspx")>
     <InlineData("AddUser.aspx")>
+    <InlineData("AddGroup.aspx")>
     Public Sub APageWithoutSessionSendsTheVisitorToSignIn(ByVal page As String)
         Dim answer = New Browser().Get(page)
         Assert.Contains(ToDefault, answer)
