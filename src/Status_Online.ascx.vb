@@ -66,9 +66,9 @@ Public Class StatusHistory
             ' Late-bound, so the data item must expose a StatusDate property.
             Dim dt As DateTime = e.Item.DataItem.StatusDate
 
-            ' Only the day of the month is compared, so rows switch shading when it differs from
-            ' the previous row's.
-            If (_prevDate.Day <> dt.Day) Then
+            ' The dates are compared, so rows switch shading when the date differs from the
+            ' previous row's.
+            If (_prevDate.Date <> dt.Date) Then
                 If Not String.IsNullOrEmpty(_prevDate) Then
                     _toggleStatus = Not _toggleStatus
                 End If

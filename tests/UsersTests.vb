@@ -24,6 +24,7 @@ Public Class UsersTests
     <InlineData("Users.aspx")>
     <InlineData("AddUser.aspx")>
     <InlineData("AddGroup.aspx")>
+    <InlineData("Status_Online.aspx")>
     Public Sub APageWithoutSessionSendsTheVisitorToSignIn(ByVal page As String)
         Dim answer = New Browser().Get(page)
         Assert.Contains(ToDefault, answer)
