@@ -35,7 +35,9 @@ Public Class AddGroupTests
         Assert.DoesNotMatch("checked=""checked"" /><label[^>]*>Central<", page)
         Assert.DoesNotMatch("<label[^>]*>Office<", page)
 
-        admin.Post("AddGroup.aspx?groupkey=" & key, "txtGroupName", "Office", "filter", "rdoGrand", CheckBox(page, "Central"), "on", "formaction", "save")
-        Assert.Equal("0|" & central, Browser.Database("SELECT FilterGroupType || '|' || RestrictionGroupKeys FROM Groups WHERE GroupKey = @p0", key))
+        Browser.Database("INSERT INTO Users (UserName, Password, GroupName) VALUES ('olga', 'pw', 'Office')")
+        admin.Post("AddGroup.aspx?groupkey=" & key, "txtGroupName", "Head office", "filter", "rdoGrand", CheckBox(page, "Central"), "on", "formaction", "save")
+        Assert.Equal("Head office|0|" & central, Browser.Database("SELECT GroupName || '|' || FilterGroupType || '|' || RestrictionGroupKeys FROM Groups WHERE GroupKey = @p0", key))
+        Assert.Equal("Head office", Browser.Database("SELECT GroupName FROM Users WHERE UserName = 'olga'"))
     End Sub
 End Class
