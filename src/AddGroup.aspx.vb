@@ -135,7 +135,7 @@ Public Class AddGroup
             Dim grp As OM.Group
             grp = e.Item.DataItem
             Dim chk = CType(e.Item.FindControl("chkGroup"), CheckBox)
-            chk.Text = grp.GroupName
+            chk.Text = HttpUtility.HtmlEncode(grp.GroupName)
             chk.Attributes.Add("GroupKey", grp.GroupKey)
 
             If _restrictionGroupKeys Is Nothing Then Return

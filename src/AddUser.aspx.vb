@@ -117,12 +117,14 @@ Public Class AddUser
                 savePath = Path.Combine(savePath, Path.GetFileName(flePhoto.FileName))
                 flePhoto.SaveAs(savePath)
 
-                'convert to bytes
-                Dim photo() As Byte = ConvertImageFiletoBytes(savePath)
-                OM.LSPro.SetUserPhoto(AccessToken, usr.UserKey, photo)
-
-                'delete file after uploaded to database
-                File.Delete(savePath)
+                Try
+                    'convert to bytes
+                    Dim photo() As Byte = ConvertImageFiletoBytes(savePath)
+                    OM.LSPro.SetUserPhoto(AccessToken, usr.UserKey, photo)
+                Finally
+                    'delete file after uploaded to database, or when that failed
+                    File.Delete(savePath)
+                End Try
             End If
 
             ClientScript.RegisterStartupScript(Me.GetType(), "closewindow", "<script>window.parent.CloseModel()</script>")

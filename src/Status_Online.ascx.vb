@@ -32,9 +32,10 @@ Public Class StatusHistory
         ddlUser.Items.Insert(0, New ListItem("-- Select One --", ""))
 
         If Not String.IsNullOrEmpty(Request("userkey")) Then
-            ' Query-string decoding turns "+" into a space, so it is restored before matching. The
-            ' key must equal a listed user's key.
-            ddlUser.SelectedValue = Request("userkey").Replace(" ", "+").Replace("\/", "/")
+            ' Query-string decoding turns "+" into a space, so it is restored before matching. A key
+            ' that no listed user has, such as a stale link's, leaves the placeholder selected.
+            Dim userkey = Request("userkey").Replace(" ", "+").Replace("\/", "/")
+            If ddlUser.Items.FindByValue(userkey) IsNot Nothing Then ddlUser.SelectedValue = userkey
         End If
     End Sub
 
@@ -69,7 +70,7 @@ Public Class StatusHistory
             ' The dates are compared, so rows switch shading when the date differs from the
             ' previous row's.
             If (_prevDate.Date <> dt.Date) Then
-                If Not String.IsNullOrEmpty(_prevDate) Then
+                If _prevDate <> #1/1/1900# Then
                     _toggleStatus = Not _toggleStatus
                 End If
                 _prevDate = dt

@@ -9,7 +9,9 @@
             </asp:TemplateColumn>
             <asp:BoundColumn DataField="UserName" HeaderText="User name" />
             <asp:BoundColumn DataField="Email" HeaderText="Email" />
-            <asp:BoundColumn DataField="GroupName" HeaderText="Group" />
+            <asp:TemplateColumn HeaderText="Group">
+                <ItemTemplate><%# HttpUtility.HtmlEncode(Eval("GroupName")) %></ItemTemplate>
+            </asp:TemplateColumn>
             <asp:HyperLinkColumn Text="Edit" DataNavigateUrlField="UserKey" DataNavigateUrlFormatString="javascript:OpenModel('AddUser.aspx?userkey={0}')" />
             <asp:HyperLinkColumn Text="History" DataNavigateUrlField="UserKey" DataNavigateUrlFormatString="javascript:OpenModel('Status_Online.aspx?userkey={0}')" />
             <asp:TemplateColumn>

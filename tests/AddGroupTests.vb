@@ -40,4 +40,13 @@ Public Class AddGroupTests
         Assert.Equal("Head office|0|" & central, Browser.Database("SELECT GroupName || '|' || FilterGroupType || '|' || RestrictionGroupKeys FROM Groups WHERE GroupKey = @p0", key))
         Assert.Equal("Head office", Browser.Database("SELECT GroupName FROM Users WHERE UserName = 'olga'"))
     End Sub
+
+    <Fact>
+    Public Sub AGroupNameWithMarkupIsShownAsText()
+        GroupKey("<b>Bold</b>")
+        Browser.Database("INSERT INTO Users (UserName, Password, GroupName) VALUES ('bea', 'pw', '<b>Bold</b>')")
+        Dim admin = Browser.SignIn("admin", "admin")
+        Assert.Contains(">&lt;b&gt;Bold&lt;/b&gt;</label>", admin.Get("AddGroup.aspx"))
+        Assert.Contains("<td>&lt;b&gt;Bold&lt;/b&gt;</td>", admin.Get("Users.aspx"))
+    End Sub
 End Class

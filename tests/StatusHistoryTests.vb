@@ -6,7 +6,7 @@ Public Class StatusHistoryTests
         Dim page = Browser.SignIn("admin", "admin").Get("Status_Online.aspx?userkey=" & key)
         Assert.Contains($"<option selected=""selected"" value=""{key}"">Ray</option>", page)
         Dim rows = Regex.Matches(page, "<tr class=""(\w+)"">\s*<td>([^<]*)</td><td>([^<]*)</td>").Cast(Of Match).Select(Function(m) $"{m.Groups(1)} {m.Groups(2)} {m.Groups(3)}")
-        Assert.Equal({"grid_alternate_item 2026-12-05 10:00:00 Online", "grid_alternate_item 2026-12-05 09:00:00 Offline", "grid_item 2026-11-05 08:00:00 Away"}, rows)
+        Assert.Equal({"grid_item 2026-12-05 10:00:00 Online", "grid_item 2026-12-05 09:00:00 Offline", "grid_alternate_item 2026-11-05 08:00:00 Away"}, rows)
     End Sub
 
     <Fact>
