@@ -1,4 +1,4 @@
-<%@ Page Language="VB" AutoEventWireup="false" CodeBehind="Status_Online.ascx.vb" Inherits="Admin.StatusHistory" %>
+<%@ Page Language="VB" AutoEventWireup="false" CodeBehind="Status_Online.aspx.vb" Inherits="Admin.StatusHistory" %>
 <!DOCTYPE html>
 <html>
 <head id="Head1" runat="server">

@@ -1,4 +1,4 @@
-<%@ Page Language="VB" AutoEventWireup="false" CodeBehind="Users.ascx.vb" Inherits="Admin.UserList" MasterPageFile="AdminMaster.master" %>
+<%@ Page Language="VB" AutoEventWireup="false" CodeBehind="Users.aspx.vb" Inherits="Admin.UserList" MasterPageFile="AdminMaster.master" %>
 <asp:Content ContentPlaceHolderID="cphMain" runat="server">
     <input type="button" value="Add user" onclick="OpenModel('AddUser.aspx')" />
     <input type="button" value="Add group" onclick="OpenModel('AddGroup.aspx')" />
