@@ -51,7 +51,7 @@ Public Class AddGroup
 
     Private Sub LoadRestrictions()
         Dim grplist = OM.LSPro.GetAllGroups(AccessToken)
-        grplist = Array.FindAll(Of OM.Group)(grplist, Function(grp) IIf(grp.GroupKey <> GroupKey, True, False))
+        grplist = Array.FindAll(Of OM.Group)(grplist, Function(grp) grp.GroupKey <> GroupKey)
 
         rptRestrictionList.DataSource = grplist
         rptRestrictionList.DataBind()
