@@ -144,8 +144,6 @@ Public Class AddUser
             Dim _BinaryReader As System.IO.BinaryReader = New System.IO.BinaryReader(_FStream)
             _tempByte = _BinaryReader.ReadBytes(Convert.ToInt32(_NumBytes))
 
-            _fileInfo = Nothing
-            _NumBytes = 0
             _FStream.Close()
             _FStream.Dispose()
             _BinaryReader.Close()
